@@ -1,0 +1,71 @@
+Imports System.IO
+Imports System.Net
+Imports System.Threading
+Imports Xunit
+
+' Starts the stand-in e-filing service from stubs/ at the URLs the settings default to, with a
+' register of one filed return.
+Public Class StandInService
+    Implements IDisposable
+
+    Private ReadOnly register As String = Path.GetTempFileName()
+    Private ReadOnly listener As HttpListener
+
+    Public Sub New()
+        File.WriteAllLines(register, {"ABCDE1234F|2024-25|ITR-V Received|123456789012345"})
+        listener = EfilingService.Program.Serve(register)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        listener.Close()
+        File.Delete(register)
+    End Sub
+End Class
+
+Public Class PanCheckTests
+    Implements IClassFixture(Of StandInService)
+
+    Public Sub New(service As StandInService)
+    End Sub
+
+    <Theory>
+    <InlineData("ABCDE1234F", "2024-25", True)>
+    <InlineData("ABCDE1234F", "2023-24", True)>
+    <InlineData("PQRST6789K", "2024-25", False)>
+    <InlineData("ABCDE12345", "2024-25", False)>
+    <InlineData(" abcde1234f ", "2024-25", True)>
+    Public Sub CheckPANWithITDOldTellsWhetherTheITRVStatusServiceKnowsThePAN(pan As String, year As String, known As Boolean)
+        Assert.Equal(known, New SystemTPTD().CheckPANWithITDOld(pan, year))
+    End Sub
+
+    <Theory>
+    <InlineData("ABCDE1234F", "2024-25", True)>
+    <InlineData("ABCDE1234F", "2023-24", True)>
+    <InlineData("PQRST6789K", "2024-25", False)>
+    <InlineData("ABCDE12345", "2024-25", False)>
+    <InlineData("abcde1234f", "2024-25", False)>
+    Public Sub CheckPANWithITDTellsWhetherTheReturnStatusServiceKnowsThePAN(pan As String, year As String, known As Boolean)
+        Assert.Equal(known, New SystemTPTD().CheckPANWithITD(pan, year))
+    End Sub
+
+    <Fact>
+    Public Sub GetReturnStatusAsyncRaisesCompletedWithTheStatusAndAcknowledgement()
+        Dim service As New ReturnStatus.returnstatusService()
+        Dim completed As ReturnStatus.getReturnStatusCompletedEventArgs = Nothing
+        Dim done As New ManualResetEventSlim()
+        AddHandler service.getReturnStatusCompleted, Sub(sender, e)
+                                                         completed = e
+                                                         done.Set()
+                                                     End Sub
+        Dim request As New ReturnStatus.getReturnStatusRequest()
+        request.LoginInfo = New ReturnStatus.LoginInfoType()
+        request.ReturnInput = New ReturnStatus.ReturnInputType()
+        request.ReturnInput.panNo = "ABCDE1234F"
+        request.ReturnInput.asseessmentyear = "2024-25"
+        service.getReturnStatusAsync(request)
+
+        Assert.True(done.Wait(TimeSpan.FromSeconds(30)))
+        Assert.Equal("ITR-V Received", completed.Result.result)
+        Assert.Equal("123456789012345", completed.Result.ackNo)
+    End Sub
+End Class
