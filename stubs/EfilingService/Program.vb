@@ -17,7 +17,7 @@ Public Module Program
     Private Const ServiceNamespace As String = "http://incometaxindiaefiling.gov.in/ditws/ITRVStatus/v_1_0"
 
     Sub Main(args As String())
-        Dim registerPath As String = If(args.Length > 0, args(0), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "returns.txt"))
+        Dim registerPath As String = If(args.Length > 0, args(0), "returns.txt")
         Serve(registerPath)
         Console.WriteLine("E-filing stand-in at " & Prefix & "ITRVStatus and " & Prefix & "ReturnStatus, register " & registerPath)
         Threading.Thread.Sleep(Threading.Timeout.Infinite)
