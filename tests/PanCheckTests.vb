@@ -28,24 +28,17 @@ Public Class PanCheckTests
     Public Sub New(service As StandInService)
     End Sub
 
+    ' The old check upper-cases and trims the PAN; the new one sends it unchanged.
     <Theory>
-    <InlineData("ABCDE1234F", "2024-25", True)>
-    <InlineData("ABCDE1234F", "2023-24", True)>
-    <InlineData("PQRST6789K", "2024-25", False)>
-    <InlineData("ABCDE12345", "2024-25", False)>
-    <InlineData(" abcde1234f ", "2024-25", True)>
-    Public Sub CheckPANWithITDOldTellsWhetherTheITRVStatusServiceKnowsThePAN(pan As String, year As String, known As Boolean)
-        Assert.Equal(known, New SystemTPTD().CheckPANWithITDOld(pan, year))
-    End Sub
-
-    <Theory>
-    <InlineData("ABCDE1234F", "2024-25", True)>
-    <InlineData("ABCDE1234F", "2023-24", True)>
-    <InlineData("PQRST6789K", "2024-25", False)>
-    <InlineData("ABCDE12345", "2024-25", False)>
-    <InlineData("abcde1234f", "2024-25", False)>
-    Public Sub CheckPANWithITDTellsWhetherTheReturnStatusServiceKnowsThePAN(pan As String, year As String, known As Boolean)
-        Assert.Equal(known, New SystemTPTD().CheckPANWithITD(pan, year))
+    <InlineData("ABCDE1234F", "2024-25", True, True)>
+    <InlineData("ABCDE1234F", "2023-24", True, True)>
+    <InlineData("PQRST6789K", "2024-25", False, False)>
+    <InlineData("ABCDE12345", "2024-25", False, False)>
+    <InlineData(" abcde1234f ", "2024-25", True, False)>
+    Public Sub PanChecksTellWhetherTheServiceKnowsThePAN(pan As String, year As String, knownToOld As Boolean, knownToNew As Boolean)
+        Dim tptd As New SystemTPTD()
+        Assert.Equal(knownToOld, tptd.CheckPANWithITDOld(pan, year))
+        Assert.Equal(knownToNew, tptd.CheckPANWithITD(pan, year))
     End Sub
 
     <Fact>
