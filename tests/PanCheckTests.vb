@@ -25,9 +25,6 @@ End Class
 Public Class PanCheckTests
     Implements IClassFixture(Of StandInService)
 
-    Public Sub New(service As StandInService)
-    End Sub
-
     ' The old check upper-cases and trims the PAN; the new one sends it unchanged.
     <Theory>
     <InlineData("ABCDE1234F", "2024-25", True, True)>
