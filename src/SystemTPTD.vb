@@ -64,8 +64,8 @@ Public Class SystemTPTD
         Exit Function
 errlbl:
         ' Only the first 11 characters of the error text are compared, so "PAN does not exist"
-        ' matches "PAN does no". Text matching no case leaves the Boolean default, False.
-        Select Case Err.Description.Substring(0, 11)
+        ' matches "PAN does no". Any other error, such as a connection failure, goes to the caller.
+        Select Case Left(Err.Description, 11)
             Case "PAN does no"
                 CheckPANWithITDOld = False
             Case "Invalid PAN"
@@ -74,6 +74,8 @@ errlbl:
                 ' A PAN with no e-return for the year is still known to the service, so it counts
                 ' as valid.
                 CheckPANWithITDOld = True
+            Case Else
+                Throw Err.GetException()
         End Select
     End Function
 
@@ -102,7 +104,7 @@ errlbl:
         strresult = objgetITRVStatusResponse.result
         Exit Function
 errlbl:
-        Select Case Err.Description.Substring(0, 11)
+        Select Case Left(Err.Description, 11)
             Case "PAN does no"
                 CheckPANWithITD = False
             Case "Invalid PAN"
@@ -112,6 +114,8 @@ errlbl:
                 CheckPANWithITD = False
             Case "No e-Return"
                 CheckPANWithITD = True
+            Case Else
+                Throw Err.GetException()
         End Select
     End Function
 End Class

@@ -22,6 +22,7 @@ Public Class StandInService
     End Sub
 End Class
 
+<Collection("localhost:8642")>
 Public Class PanCheckTests
     Implements IClassFixture(Of StandInService)
 
@@ -57,5 +58,17 @@ Public Class PanCheckTests
         Assert.True(done.Wait(TimeSpan.FromSeconds(30)))
         Assert.Equal("ITR-V Received", completed.Result.result)
         Assert.Equal("123456789012345", completed.Result.ackNo)
+    End Sub
+End Class
+
+' In the PAN tests' collection, so it never runs while their stand-in is listening.
+<Collection("localhost:8642")>
+Public Class UnreachableServiceTests
+
+    <Fact>
+    Public Sub PanChecksFailWhenTheServiceCannotBeReached()
+        Dim tptd As New SystemTPTD()
+        Assert.Throws(Of WebException)(Function() tptd.CheckPANWithITDOld("ABCDE1234F", "2024-25"))
+        Assert.Throws(Of WebException)(Function() tptd.CheckPANWithITD("ABCDE1234F", "2024-25"))
     End Sub
 End Class
