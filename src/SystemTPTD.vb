@@ -45,7 +45,7 @@ Public Class SystemTPTD
     Public Function CheckPANWithITDOld(ByVal strPAN As String, ByVal strAY As String) As Boolean
         Dim objstatusservice As New VALLEMEX.in.gov.incometaxindiaefiling.itrvstatusService()
         Dim objGetITRVStatus As New VALLEMEX.in.gov.incometaxindiaefiling.getITRVStatusRequest()
-        Dim objgetITRVStatusResponse As New VALLEMEX.in.gov.incometaxindiaefiling.getITRVStatusResponse()
+        Dim objgetITRVStatusResponse As VALLEMEX.in.gov.incometaxindiaefiling.getITRVStatusResponse
         Dim strresult As String
         On Error GoTo errlbl
         strresult = ""
@@ -54,7 +54,6 @@ Public Class SystemTPTD
         ' This service gets the PAN upper-cased and trimmed, while CheckPANWithITD sends it
         ' unchanged.
         objGetITRVStatus.PAN = strPAN.ToUpper.Trim
-        objgetITRVStatusResponse = New VALLEMEX.in.gov.incometaxindiaefiling.getITRVStatusResponse()
         objgetITRVStatusResponse = objstatusservice.getITRVStatus(objGetITRVStatus)
 
         ' Any reply without a fault counts as valid; the result text does not change the return
@@ -85,7 +84,7 @@ errlbl:
         Dim objGetITRVStatus As New ReturnStatus.getReturnStatusRequest()
         Dim objLoginInfoType As New ReturnStatus.LoginInfoType()
         Dim objReturnInputType As New ReturnStatus.ReturnInputType
-        Dim objgetITRVStatusResponse As New ReturnStatus.getReturnStatusResponse()
+        Dim objgetITRVStatusResponse As ReturnStatus.getReturnStatusResponse
         Dim strresult As String
         On Error GoTo errlbl
         strresult = ""
@@ -97,7 +96,6 @@ errlbl:
         objReturnInputType.panNo = strPAN
         objGetITRVStatus.LoginInfo = objLoginInfoType
         objGetITRVStatus.ReturnInput = objReturnInputType
-        objgetITRVStatusResponse = New ReturnStatus.getReturnStatusResponse()
         objgetITRVStatusResponse = objstatusservice.getReturnStatus(objGetITRVStatus)
 
         CheckPANWithITD = True
