@@ -81,10 +81,10 @@ errlbl:
 
     Public Function CheckPANWithITD(ByVal strPAN As String, ByVal strAY As String) As Boolean
         Dim objstatusservice As New ReturnStatus.returnstatusService()
-        Dim objGetITRVStatus As New ReturnStatus.getReturnStatusRequest()
+        Dim objGetReturnStatus As New ReturnStatus.getReturnStatusRequest()
         Dim objLoginInfoType As New ReturnStatus.LoginInfoType()
         Dim objReturnInputType As New ReturnStatus.ReturnInputType
-        Dim objgetITRVStatusResponse As ReturnStatus.getReturnStatusResponse
+        Dim objgetReturnStatusResponse As ReturnStatus.getReturnStatusResponse
         Dim strresult As String
         On Error GoTo errlbl
         strresult = ""
@@ -94,12 +94,12 @@ errlbl:
         objLoginInfoType.password = "<ERI-PASSWORD>"
         objReturnInputType.asseessmentyear = strAY
         objReturnInputType.panNo = strPAN
-        objGetITRVStatus.LoginInfo = objLoginInfoType
-        objGetITRVStatus.ReturnInput = objReturnInputType
-        objgetITRVStatusResponse = objstatusservice.getReturnStatus(objGetITRVStatus)
+        objGetReturnStatus.LoginInfo = objLoginInfoType
+        objGetReturnStatus.ReturnInput = objReturnInputType
+        objgetReturnStatusResponse = objstatusservice.getReturnStatus(objGetReturnStatus)
 
         CheckPANWithITD = True
-        strresult = objgetITRVStatusResponse.result
+        strresult = objgetReturnStatusResponse.result
         Exit Function
 errlbl:
         Select Case Left(Err.Description, 11)
